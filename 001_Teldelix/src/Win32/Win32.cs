@@ -56,6 +56,18 @@ namespace Teldelix.Win32
     #endregion
 
 
+    #region NMHDR 構造体 の定義
+    /// <summary>
+    /// The header that opens every WM_NOTIFY payload.
+    /// </summary>
+    public struct NMHDR
+    {
+        public IntPtr hwndFrom;
+        public IntPtr idFrom;
+        public uint code;
+    }
+    #endregion
+
     #region NMCUSTOMDRAW 構造体 の定義
     public struct NMCUSTOMDRAW
     {
