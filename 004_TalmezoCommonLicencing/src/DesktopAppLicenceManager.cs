@@ -55,7 +55,7 @@ namespace Talmezo.Common.Licencing
 		/// </summary>
 		protected void ActivateForFirstTime()
 		{
-			Talmezo.Common.Licencing.UI.RequiresActivation ra = new Talmezo.Common.Licencing.UI.RequiresActivation();
+			Talmezo.Common.Licencing.UI.RequiresActivation ra = new Talmezo.Common.Licencing.UI.RequiresActivation(MessageForActivation);
 			System.Windows.Forms.DialogResult clickedButton = ra.ShowDialog();
 
 			if (clickedButton != System.Windows.Forms.DialogResult.Cancel)

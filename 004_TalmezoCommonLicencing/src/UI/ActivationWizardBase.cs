@@ -29,7 +29,7 @@ namespace Talmezo.Common.Licencing.UI
         protected void SetButtonStatus(bool previousEnabled, bool nextEnabled)
         {
             previousButton.Enabled = previousEnabled;
-            nextButton.Enabled = true;
+            nextButton.Enabled = nextEnabled;
         }
 
         /// <summary>
