@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Linq;
 using System.Text;
 using Talmezo.Common;
 using System.Globalization;
@@ -10,6 +11,8 @@ using Talmezo.Common.ExceptionReporting.Properties;
 using System.Web;
 using Talmezo.Common.Licencing;
 using System.Diagnostics;
+using System.Net;
+using System.Threading;
 
 namespace Talmezo.Common.ExceptionReporting
 {
@@ -240,5 +243,153 @@ namespace Talmezo.Common.ExceptionReporting
                 xmlWriter.WriteEndElement();
             }
         }
+	}
+
+	/// <summary>
+	/// Handles the program's unhandled exceptions: it writes a report, asks the user whether to
+	/// send it, posts it to the submission address, then restarts or closes the program.
+	/// </summary>
+	public class ExceptionReporter
+	{
+		private const string USER_MESSAGE_FRAGMENT = "<userMsg>[none entered]</userMsg>";
+
+		private static readonly ExceptionReporter singletonInstance = new ExceptionReporter();
+
+		private ExceptionReporterSettings settings;
+		private bool isHandlerAttached;
+
+		private ExceptionReporter()
+		{
+		}
+
+		public static ExceptionReporter SingletonInstance
+		{
+			get { return singletonInstance; }
+		}
+
+		public ExceptionReporterSettings Settings
+		{
+			get { return settings; }
+		}
+
+		/// <summary>
+		/// Keeps the settings and handles the unhandled exceptions of the program's threads. The
+		/// handlers are attached once; a later call only replaces the settings.
+		/// </summary>
+		public void AttachExceptionHandler(ExceptionReporterSettings settings)
+		{
+			lock (this)
+			{
+				this.settings = settings;
+				if (!isHandlerAttached)
+				{
+					Application.ThreadException += new ThreadExceptionEventHandler(Application_ThreadException);
+					AppDomain.CurrentDomain.UnhandledException += new UnhandledExceptionEventHandler(CurrentDomain_UnhandledException);
+					isHandlerAttached = true;
+				}
+			}
+		}
+
+		private void Application_ThreadException(object sender, ThreadExceptionEventArgs e)
+		{
+			ReportException(e.Exception);
+		}
+
+		private void CurrentDomain_UnhandledException(object sender, UnhandledExceptionEventArgs e)
+		{
+			ReportException(e.ExceptionObject as Exception);
+		}
+
+		private void ReportException(Exception exception)
+		{
+			string report = CreateReport(exception);
+			if (settings.HideOpenForms)
+			{
+				foreach (Form openForm in new List<Form>(Application.OpenForms.Cast<Form>()))
+				{
+					openForm.Hide();
+				}
+			}
+			bool restart;
+			using (ExceptionReportingForm form = new ExceptionReportingForm(settings, report))
+			{
+				if (form.ShowDialog() == DialogResult.OK)
+				{
+					try
+					{
+						string response = SendReport(report, form.UserMessage);
+						if (settings.AllowUserMessageInResponse && !string.IsNullOrEmpty(response))
+						{
+							MessageBox.Show(response, settings.ProductName);
+						}
+					}
+					catch (WebException ex)
+					{
+						MessageBox.Show("The report could not be sent: " + ex.Message, settings.ProductName,
+						                MessageBoxButtons.OK, MessageBoxIcon.Warning);
+					}
+				}
+				restart = form.RestartSoftware;
+			}
+			if (restart)
+			{
+				Application.Restart();
+			}
+			else
+			{
+				Application.Exit();
+			}
+		}
+
+		/// <summary>
+		/// Writes the report: the product, its version, the licence signature, the custom data,
+		/// the exception and the fragment that the user's message replaces.
+		/// </summary>
+		internal string CreateReport(Exception exception)
+		{
+			StringBuilder sb = new StringBuilder();
+			XmlWriterSettings writerSettings = new XmlWriterSettings { Indent = true, IndentChars = "  ", OmitXmlDeclaration = true };
+			using (XmlWriter xmlWriter = XmlWriter.Create(sb, writerSettings))
+			{
+				xmlWriter.WriteStartElement("report");
+				xmlWriter.WriteElementString("product", settings.ProductName);
+				xmlWriter.WriteElementString("version", Application.ProductVersion);
+				xmlWriter.WriteElementString("licenceSignature", settings.LicenceSignature);
+				xmlWriter.WriteStartElement("customData");
+				foreach (KeyValuePair<string, string> datum in settings.CustomData)
+				{
+					xmlWriter.WriteStartElement("datum");
+					xmlWriter.WriteAttributeString("key", datum.Key);
+					xmlWriter.WriteAttributeString("value", datum.Value);
+					xmlWriter.WriteEndElement();
+				}
+				xmlWriter.WriteEndElement();
+				xmlWriter.WriteStartElement("exception");
+				Logger.SerializeException(exception, xmlWriter);
+				xmlWriter.WriteEndElement();
+				// Written as USER_MESSAGE_FRAGMENT, which SendReport and the details form replace.
+				xmlWriter.WriteElementString("userMsg", "[none entered]");
+				xmlWriter.WriteEndElement();
+			}
+			return sb.ToString();
+		}
+
+		/// <summary>
+		/// Puts the user's message into the report, when the settings allow one, and posts the
+		/// report form-encoded to the submission address.
+		/// </summary>
+		/// <returns>The server's answer.</returns>
+		internal string SendReport(string report, string userMessage)
+		{
+			if (settings.AllowUserMessage)
+			{
+				report = report.Replace(USER_MESSAGE_FRAGMENT, "<userMsg>" + userMessage.Replace("<", "&lt;").Replace(">", "&gt;") + "</userMsg>");
+			}
+			using (WebClient client = new WebClient())
+			{
+				client.Headers[HttpRequestHeader.ContentType] = "application/x-www-form-urlencoded";
+				return client.UploadString(settings.SubmissionUrl, "report=" + HttpUtility.UrlEncode(report));
+			}
+		}
 	}
 }

@@ -25,7 +25,7 @@ namespace Talmezo.Tools.FileUsage.Update {
 						settings.HideOpenForms = true;
 						settings.OfferTellMeMoreLink = true;
 						settings.ProductName = "Talmezo FileUsage";
-						settings.RestartOption = ExceptionReporterSettings.RestartOptions.NoRestart;
+						settings.RestartOption = ExceptionReporterSettings.RestartOptions.NeverRestart;
 						settings.SubmissionUrl = "http://www.product-vendor.example/SubmitReport.asp";
 						settings.LicenceSignature = "LICENCE_SIGNATURE_PLACEHOLDER";
 						// The installation id goes into each report as "iid" in "D" format,

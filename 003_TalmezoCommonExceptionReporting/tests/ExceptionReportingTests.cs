@@ -1,0 +1,215 @@
+using System;
+using System.Diagnostics;
+using System.IO;
+using System.Net;
+using System.Net.Sockets;
+using System.Text;
+using System.Threading;
+using System.Web;
+using System.Windows.Forms;
+using System.Xml;
+using Xunit;
+
+[assembly: CollectionBehavior(DisableTestParallelization = true)]
+
+namespace Talmezo.Common.ExceptionReporting.Tests
+{
+    public class ExceptionReportingTests
+    {
+        private static Exception Thrown(Exception exception)
+        {
+            try
+            {
+                throw exception;
+            }
+            catch (Exception ex)
+            {
+                return ex;
+            }
+        }
+
+        private static string Serialize(Exception exception)
+        {
+            StringBuilder sb = new StringBuilder();
+            using (XmlWriter writer = XmlWriter.Create(sb, new XmlWriterSettings { ConformanceLevel = ConformanceLevel.Fragment }))
+            {
+                writer.WriteStartElement("exception");
+                Logger.SerializeException(exception, writer);
+                writer.WriteEndElement();
+            }
+            return sb.ToString();
+        }
+
+        [Fact]
+        public void SerializeExceptionWritesTypeMessageStackDataAndInnerExceptions()
+        {
+            Exception inner = new SocketException(10061);
+            Exception outer = Thrown(new InvalidOperationException("outer <msg>", inner));
+            outer.Data["file"] = "a.txt";
+
+            XmlDocument doc = new XmlDocument();
+            doc.LoadXml(Serialize(outer));
+            XmlElement root = doc.DocumentElement;
+            Assert.Equal("System.InvalidOperationException", root["type"].InnerText);
+            Assert.Equal("outer <msg>", root["msg"].InnerText);
+            Assert.Contains("Thrown", root["stacktrace"].InnerText);
+            Assert.Equal("file", root["data"]["datum"].GetAttribute("key"));
+            Assert.Equal("a.txt", root["data"]["datum"].GetAttribute("value"));
+            Assert.Null(root["type-specific-code"]);
+            XmlElement innerElement = root["inner-exception"];
+            Assert.Equal("System.Net.Sockets.SocketException", innerElement["type"].InnerText);
+            Assert.Equal("10061", innerElement["type-specific-code"].InnerText);
+            Assert.Equal("", innerElement["stacktrace"].InnerText);
+            Assert.Null(innerElement["data"]);
+        }
+
+        [Fact]
+        public void ServiceLogExceptionWritesTheXmlToTheTraceSource()
+        {
+            TraceSource source = new TraceSource("test", SourceLevels.All);
+            StringWriter output = new StringWriter();
+            source.Listeners.Add(new TextWriterTraceListener(output));
+            Logger.ServiceLogException(source, new ArgumentException("bad value"), 42);
+            source.Flush();
+
+            Assert.Contains("<type>System.ArgumentException</type>", output.ToString());
+            Assert.Contains("<msg>bad value</msg>", output.ToString());
+            Assert.Contains("42", output.ToString());
+            Assert.Throws<ArgumentNullException>(() => Logger.ServiceLogException(null, new Exception(), 0));
+            Assert.Throws<ArgumentNullException>(() => Logger.ServiceLogException(source, null, 0));
+        }
+
+        private static ExceptionReporterSettings NewSettings()
+        {
+            ExceptionReporterSettings settings = new ExceptionReporterSettings();
+            settings.ProductName = "Test Product";
+            settings.CompanyName = "Test Company";
+            settings.LicenceSignature = "1234-5678";
+            settings.CustomData.Add("iid", "abc");
+            return settings;
+        }
+
+        [Fact]
+        public void ReportHoldsProductLicenceCustomDataExceptionAndUserMessageFragment()
+        {
+            ExceptionReporter reporter = ExceptionReporter.SingletonInstance;
+            reporter.AttachExceptionHandler(NewSettings());
+            string report = reporter.CreateReport(Thrown(new IOException("disk full")));
+
+            XmlDocument doc = new XmlDocument();
+            doc.LoadXml(report);
+            XmlElement root = doc.DocumentElement;
+            Assert.Equal("Test Product", root["product"].InnerText);
+            Assert.Equal(Application.ProductVersion, root["version"].InnerText);
+            Assert.Equal("1234-5678", root["licenceSignature"].InnerText);
+            Assert.Equal("abc", ((XmlElement)root.SelectSingleNode("customData/datum[@key='iid']")).GetAttribute("value"));
+            Assert.Equal("System.IO.IOException", root["exception"]["type"].InnerText);
+            Assert.Contains("<userMsg>[none entered]</userMsg>", report);
+        }
+
+        [Fact]
+        public void SendReportPostsTheReportWithTheEscapedUserMessage()
+        {
+            int port;
+            TcpListener probe = new TcpListener(IPAddress.Loopback, 0);
+            probe.Start();
+            port = ((IPEndPoint)probe.LocalEndpoint).Port;
+            probe.Stop();
+
+            HttpListener listener = new HttpListener();
+            listener.Prefixes.Add("http://127.0.0.1:" + port + "/");
+            listener.Start();
+            string received = null, contentType = null;
+            Thread server = new Thread(() =>
+            {
+                HttpListenerContext context = listener.GetContext();
+                contentType = context.Request.ContentType;
+                using (StreamReader reader = new StreamReader(context.Request.InputStream))
+                {
+                    received = HttpUtility.ParseQueryString(reader.ReadToEnd())["report"];
+                }
+                byte[] answer = Encoding.UTF8.GetBytes("Report 1 received.");
+                context.Response.OutputStream.Write(answer, 0, answer.Length);
+                context.Response.Close();
+            });
+            server.Start();
+            try
+            {
+                ExceptionReporterSettings settings = NewSettings();
+                settings.AllowUserMessage = true;
+                settings.SubmissionUrl = "http://127.0.0.1:" + port + "/exceptionreporting/submitreport.asp";
+                ExceptionReporter reporter = ExceptionReporter.SingletonInstance;
+                reporter.AttachExceptionHandler(settings);
+                string report = reporter.CreateReport(Thrown(new IOException("disk full")));
+
+                Assert.Equal("Report 1 received.", reporter.SendReport(report, "I clicked <Save> & it broke"));
+                Assert.True(server.Join(5000));
+                Assert.Equal("application/x-www-form-urlencoded", contentType);
+                Assert.Equal(report.Replace("<userMsg>[none entered]</userMsg>", "<userMsg>I clicked &lt;Save&gt; & it broke</userMsg>"), received);
+            }
+            finally
+            {
+                listener.Close();
+            }
+        }
+
+        [Fact]
+        public void SendReportThatFailsThrowsWebException()
+        {
+            // A send that fails throws the WebException the reporter tells the user of.
+            ExceptionReporterSettings settings = NewSettings();
+            settings.SubmissionUrl = "http://127.0.0.1:1/submit";
+            ExceptionReporter.SingletonInstance.AttachExceptionHandler(settings);
+            Assert.Throws<WebException>(() => ExceptionReporter.SingletonInstance.SendReport("<report/>", ""));
+        }
+
+        [Fact]
+        public void ReportingFormFollowsTheRestartOptionAndUserMessageSetting()
+        {
+            ExceptionReporterSettings settings = NewSettings();
+            foreach (ExceptionReporterSettings.RestartOptions option in Enum.GetValues(typeof(ExceptionReporterSettings.RestartOptions)))
+            {
+                settings.RestartOption = option;
+                using (ExceptionReportingForm form = new ExceptionReportingForm(settings, "<report/>"))
+                {
+                    form.Show();
+                    Control restart = form.Controls.Find("restartSoftware", true)[0];
+                    Assert.Equal(option == ExceptionReporterSettings.RestartOptions.AskUser, restart.Visible);
+                    Assert.Equal(option != ExceptionReporterSettings.RestartOptions.NeverRestart, form.RestartSoftware);
+                    Assert.Equal("&Restart Test Product.", restart.Text);
+                    Assert.Equal("Test Product Exception Reporting", form.Text);
+                    Assert.Contains("Test Product", form.Controls.Find("errorReportLabel", true)[0].Text);
+                }
+            }
+
+            settings.AllowUserMessage = false;
+            using (ExceptionReportingForm form = new ExceptionReportingForm(settings, "<report/>"))
+            {
+                form.Show();
+                Control message = form.Controls.Find("userMessageTextBox", true)[0];
+                Assert.False(message.Visible);
+                Assert.Equal(message.Top, form.ClientSize.Height);
+            }
+            settings.AllowUserMessage = true;
+            using (ExceptionReportingForm form = new ExceptionReportingForm(settings, "<report/>"))
+            {
+                form.Show();
+                Control message = form.Controls.Find("userMessageTextBox", true)[0];
+                Assert.True(message.Visible);
+                Assert.True(form.ClientSize.Height > message.Bottom);
+            }
+        }
+
+        [Fact]
+        public void DetailsFormPutsTheEscapedMessageInPlaceOfTheFragment()
+        {
+            ExceptionReporterSettings settings = NewSettings();
+            using (ExceptionReportDetailsForm form = new ExceptionReportDetailsForm(settings, "<r><userMsg>[none entered]</userMsg></r>", "a<b>"))
+            {
+                Assert.Equal("<r><userMsg>a&lt;b&gt;</userMsg></r>", form.Controls.Find("reportContentsTextbox", true)[0].Text);
+                Assert.Equal("Test Product Error Report Details", form.Text);
+                Assert.Contains("Test Company", form.Controls.Find("explainLabel", true)[0].Text);
+            }
+        }
+    }
+}
