@@ -140,4 +140,16 @@ Public Class DirPath
 
 End Class
 
+Public Class Filepath
+    Inherits PathBase
+
+    ''' <summary>
+    ''' The file name with its extension, such as "a.txt" for "C:\dir\a.txt".
+    ''' </summary>
+    Public Shared Function GetNameWithExt(ByVal path As String) As String
+        Return IO.Path.GetFileName(path)
+    End Function
+
+End Class
+
 End Namespace

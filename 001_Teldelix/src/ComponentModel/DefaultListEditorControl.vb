@@ -13,7 +13,7 @@ Public Class DefaultListEditorControl : Inherits PropertyGrid : Implements IEdit
         PropertySort = PropertySort.NoSort
     End Sub
 
-    Public Sub SetSelectedObjects(ByVal objects() As Object)
+    Public Sub SetSelectedObjects(ByVal objects() As Object) Implements IEditor.SetSelectedObjects
         SelectedObjects = objects
     End Sub
 
@@ -22,5 +22,8 @@ Public Class DefaultListEditorControl : Inherits PropertyGrid : Implements IEdit
     End Sub
 
     Public Event ValueChanged() Implements IEditor.ValueChanged
+    Public Sub RaiseValueChanged() Implements IEditor.RaiseValueChanged
+        RaiseEvent ValueChanged()
+    End Sub
 End Class
 End Namespace

@@ -1,0 +1,3 @@
+Namespace Teldelix
+Public Delegate Sub ParamDelegate(Of T)(ByVal value As T)
+End Namespace
