@@ -74,8 +74,12 @@ Public Module Program
                                             Next
                                         End Sub
         AddHandler editList.Click, Sub()
+                                       ' Remove, Up and Down change the rows alone, so the list is taken from them first.
+                                       Tasks = List.lv.Items.Cast(Of ListViewItem)().Select(Function(item) CType(item.Tag, Task)).ToList()
                                        Call New ListEditor().EditValue(Tasks, GetType(Task), "Tasks")
                                        FillList()
+                                       ' The refilled rows hold the edited copies, so the editor is moved onto one of them.
+                                       If List.lv.Items.Count > 0 Then List.lv.Items(0).Selected = True
                                    End Sub
         FillList()
         Application.Run(form)

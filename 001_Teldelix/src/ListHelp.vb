@@ -19,8 +19,8 @@ Public Class ListHelp
     Public Shared Function GetDoubleList(ByVal startValue As Single, ByVal endValue As Single, ByVal stepValue As Double, ByVal digits As Integer) As List(Of Object)
         Dim list As New List(Of Object)
 
-        Dim d As Double = CDbl(startValue)
-        Do While d <= endValue
+        Dim d As Double = Math.Round(CDbl(startValue), digits)
+        Do While d <= Math.Round(CDbl(endValue), digits)
             list.Add(d)
             d += stepValue
             ' Rounding each step stops floating drift from skipping the end value. For example, 0

@@ -228,5 +228,24 @@ Public Class EditorTests
         Assert.True(editor.ReadOnly)
         Assert.False(editor.Focused)
     End Sub
+
+    <Fact()> _
+    Public Sub ScintillaTakesTheFocusInFallbackModeAndItsFormStaysOpen()
+        Dim form As New Form
+        Dim editor As New Scintilla
+        form.Controls.Add(editor)
+        Dim stayedOpen As Boolean = False
+        Dim timer As New Timer
+        timer.Interval = 200
+        AddHandler form.Shown, Sub() editor.Focus()
+        AddHandler timer.Tick, Sub()
+                                   timer.Stop()
+                                   stayedOpen = form.Visible
+                                   form.Close()
+                               End Sub
+        timer.Start()
+        Application.Run(form)
+        Assert.True(stayedOpen)
+    End Sub
 End Class
 End Namespace

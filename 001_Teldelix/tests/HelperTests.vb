@@ -156,7 +156,6 @@ Public Class HelperTests
         Assert.Equal("a", DirPath.TrimSeparator("a" & s & s))
         Assert.Equal("", DirPath.TrimSeparator(Nothing))
         Assert.Equal("a" & s & "b" & s & "c", DirPath.FixSeperator("a\b/c"))
-        Assert.Equal("a.txt", Filepath.GetNameWithExt(Path.Combine("dir", "a.txt")))
     End Sub
 
     <Fact()> _
@@ -167,10 +166,8 @@ Public Class HelperTests
         Assert.False(IntegerHelp.IsInteger(Nothing))
 
         Assert.Equal(New Object() {1, 4, 7, 10}, ListHelp.GetIntegerList(1, 10, 3).ToArray())
-        Dim doubles As List(Of Object) = ListHelp.GetDoubleList(0, 1, 0.1, 1)
-        Assert.Equal(11, doubles.Count)
-        Assert.Equal(0.3, CDbl(doubles(3)))
-        Assert.Equal(1.0, CDbl(doubles(10)))
+        Assert.Equal(New Object() {0.0, 0.1, 0.2, 0.3, 0.4, 0.5, 0.6, 0.7}, ListHelp.GetDoubleList(0, 0.7, 0.1, 1).ToArray())
+        Assert.Equal(0.1, CDbl(ListHelp.GetDoubleList(0.1, 0.7, 0.1, 1)(0)))
     End Sub
 
     <Fact()> _

@@ -32,6 +32,8 @@ namespace Talmezo.Common
 
 		// Members to track the overall progress
 		private List<ThreadPooledTask> tasksRunning = new List<ThreadPooledTask>();
+		// Guards tasksRunning and the message taken from it, which the tasks' threads change.
+		private readonly object tasksRunningLock = new object();
 		private int overallProgressMaximum;
 		private int overallProgressValue;
 		private string statusMessage;
@@ -57,12 +59,15 @@ namespace Talmezo.Common
 		public ThreadPooledTask CreateTask(WaitCallback taskMethodToRun, string taskStatusMessage, int taskProgressMaximum)
 		{
 			ThreadPooledTask newChild = new ThreadPooledTask(this, taskProgressMaximum, taskStatusMessage);
-			tasksRunning.Add(newChild);
-			// The message follows the oldest running task. It is replaced only while it is still
-			// the default, so a later task never overwrites the message of one already running.
-			if (statusMessage == DEFAULT_STATUS_MESSAGE)
+			lock (tasksRunningLock)
 			{
-				statusMessage = tasksRunning[0].StatusMessage;
+				tasksRunning.Add(newChild);
+				// The message follows the oldest running task. It is replaced only while it is still
+				// the default, so a later task never overwrites the message of one already running.
+				if (statusMessage == DEFAULT_STATUS_MESSAGE)
+				{
+					statusMessage = tasksRunning[0].StatusMessage;
+				}
 			}
 
 			// The maximum is added before the work item is queued, so the overall maximum already
@@ -104,20 +109,23 @@ namespace Talmezo.Common
 		/// <param name="child">The child that is completing.</param>
 		internal void ChildCompleted(ThreadPooledTask child)
 		{
-			tasksRunning.Remove(child);
-			// This removes the child's final share so the totals cover only running tasks. For
-			// example, totals of 130/300 less a finished task at 100/100 leave 30/200.
-			Interlocked.Add(ref overallProgressValue, -child.ProgressValue);
-			Interlocked.Add(ref overallProgressMaximum, -child.ProgressMaximum);
+			lock (tasksRunningLock)
+			{
+				tasksRunning.Remove(child);
+				// This removes the child's final share so the totals cover only running tasks. For
+				// example, totals of 130/300 less a finished task at 100/100 leave 30/200.
+				Interlocked.Add(ref overallProgressValue, -child.ProgressValue);
+				Interlocked.Add(ref overallProgressMaximum, -child.ProgressMaximum);
 
-			if (tasksRunning.Count == 0)
-			{
-				// Going back to the default also lets the next CreateTask take over the message.
-				statusMessage = DEFAULT_STATUS_MESSAGE;
-			}
-			else
-			{
-				statusMessage = tasksRunning[0].StatusMessage;
+				if (tasksRunning.Count == 0)
+				{
+					// Going back to the default also lets the next CreateTask take over the message.
+					statusMessage = DEFAULT_STATUS_MESSAGE;
+				}
+				else
+				{
+					statusMessage = tasksRunning[0].StatusMessage;
+				}
 			}
 
 			OnTaskStatusChanged();

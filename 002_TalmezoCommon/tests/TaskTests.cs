@@ -49,6 +49,59 @@ namespace Talmezo.Common.Tests
             }
         }
 
+        [Fact]
+        public void TasksThatEndTogetherLeaveTheListReady()
+        {
+            ThreadPooledTaskList list = ThreadPooledTaskList.SingletonInstance;
+            string lastMessage = null;
+            EventHandler<ThreadPooledTaskStatusChangedEventArgs> handler = (s, e) => lastMessage = e.CurrentMessage;
+            list.TaskStatusChanged += handler;
+            List<Exception> errors = new List<Exception>();
+            try
+            {
+                for (int round = 0; round < 200; round++)
+                {
+                    // The message of the round's first task is taken only if the last round left
+                    // the list at its default message with no task in it.
+                    ManualResetEvent go = new ManualResetEvent(false);
+                    CountdownEvent done = new CountdownEvent(4);
+                    for (int i = 0; i < 4; i++)
+                    {
+                        list.CreateTask(state =>
+                        {
+                            go.WaitOne();
+                            try
+                            {
+                                ThreadPooledTask task = (ThreadPooledTask)state;
+                                task.IncrementProgress();
+                                task.Complete();
+                            }
+                            catch (Exception ex)
+                            {
+                                lock (errors)
+                                {
+                                    errors.Add(ex);
+                                }
+                            }
+                            done.Signal();
+                        }, "Round " + round + " task " + i, 1);
+                    }
+                    Assert.Equal("Round " + round + " task 0", lastMessage);
+                    Assert.Equal(4, list.ProgressMaximum);
+
+                    go.Set();
+                    Assert.True(done.Wait(5000));
+                    Assert.Empty(errors);
+                    Assert.Equal(0, list.ProgressMaximum);
+                    Assert.Equal(0, list.ProgressValue);
+                }
+            }
+            finally
+            {
+                list.TaskStatusChanged -= handler;
+            }
+        }
+
         private class Callback : IScheduledCallback
         {
             public ManualResetEvent Called = new ManualResetEvent(false);

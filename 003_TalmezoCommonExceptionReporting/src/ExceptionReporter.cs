@@ -307,7 +307,8 @@ namespace Talmezo.Common.ExceptionReporting
 			{
 				foreach (Form openForm in new List<Form>(Application.OpenForms.Cast<Form>()))
 				{
-					openForm.Hide();
+					// Each form is hidden on its own thread, as the exception may come from another.
+					openForm.Invoke(new MethodInvoker(openForm.Hide));
 				}
 			}
 			bool restart;

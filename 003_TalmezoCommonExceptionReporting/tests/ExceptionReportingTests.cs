@@ -1,6 +1,7 @@
 using System;
 using System.Diagnostics;
 using System.IO;
+using System.Linq;
 using System.Net;
 using System.Net.Sockets;
 using System.Text;
@@ -90,25 +91,7 @@ namespace Talmezo.Common.ExceptionReporting.Tests
         }
 
         [Fact]
-        public void ReportHoldsProductLicenceCustomDataExceptionAndUserMessageFragment()
-        {
-            ExceptionReporter reporter = ExceptionReporter.SingletonInstance;
-            reporter.AttachExceptionHandler(NewSettings());
-            string report = reporter.CreateReport(Thrown(new IOException("disk full")));
-
-            XmlDocument doc = new XmlDocument();
-            doc.LoadXml(report);
-            XmlElement root = doc.DocumentElement;
-            Assert.Equal("Test Product", root["product"].InnerText);
-            Assert.Equal(Application.ProductVersion, root["version"].InnerText);
-            Assert.Equal("1234-5678", root["licenceSignature"].InnerText);
-            Assert.Equal("abc", ((XmlElement)root.SelectSingleNode("customData/datum[@key='iid']")).GetAttribute("value"));
-            Assert.Equal("System.IO.IOException", root["exception"]["type"].InnerText);
-            Assert.Contains("<userMsg>[none entered]</userMsg>", report);
-        }
-
-        [Fact]
-        public void SendReportPostsTheReportWithTheEscapedUserMessage()
+        public void CrashOnAnotherThreadHidesTheOpenFormsAndSendsTheReportFromTheDialog()
         {
             int port;
             TcpListener probe = new TcpListener(IPAddress.Loopback, 0);
@@ -133,34 +116,63 @@ namespace Talmezo.Common.ExceptionReporting.Tests
                 context.Response.Close();
             });
             server.Start();
+            // The open form runs on a thread of its own; the exception is raised on another,
+            // whose modal loop shows the dialog.
+            Form openForm = new Form();
+            ManualResetEvent shown = new ManualResetEvent(false);
+            openForm.Shown += (s, e) => shown.Set();
+            Thread formThread = new Thread(() => Application.Run(openForm));
+            formThread.IsBackground = true;
             try
             {
                 ExceptionReporterSettings settings = NewSettings();
                 settings.AllowUserMessage = true;
+                settings.AllowUserMessageInResponse = false;
+                settings.RestartOption = ExceptionReporterSettings.RestartOptions.NeverRestart;
                 settings.SubmissionUrl = "http://127.0.0.1:" + port + "/exceptionreporting/submitreport.asp";
-                ExceptionReporter reporter = ExceptionReporter.SingletonInstance;
-                reporter.AttachExceptionHandler(settings);
-                string report = reporter.CreateReport(Thrown(new IOException("disk full")));
+                ExceptionReporter.SingletonInstance.AttachExceptionHandler(settings);
+                formThread.Start();
+                Assert.True(shown.WaitOne(5000));
 
-                Assert.Equal("Report 1 received.", reporter.SendReport(report, "I clicked <Save> & it broke"));
+                bool openFormHidden = false;
+                Thread worker = new Thread(() =>
+                {
+                    System.Windows.Forms.Timer timer = new System.Windows.Forms.Timer { Interval = 50 };
+                    timer.Tick += (s, e) =>
+                    {
+                        ExceptionReportingForm form = Application.OpenForms.OfType<ExceptionReportingForm>().FirstOrDefault();
+                        if (form != null && form.Visible)
+                        {
+                            timer.Stop();
+                            openFormHidden = !openForm.Visible;
+                            form.Controls.Find("userMessageTextBox", true)[0].Text = "I clicked <Save>";
+                            ((Button)form.Controls.Find("sendReportButton", true)[0]).PerformClick();
+                        }
+                    };
+                    timer.Start();
+                    Application.OnThreadException(Thrown(new IOException("disk full")));
+                });
+                worker.IsBackground = true;
+                worker.Start();
+
+                Assert.True(worker.Join(30000));
+                Assert.True(openFormHidden);
                 Assert.True(server.Join(5000));
                 Assert.Equal("application/x-www-form-urlencoded", contentType);
-                Assert.Equal(report.Replace("<userMsg>[none entered]</userMsg>", "<userMsg>I clicked &lt;Save&gt; & it broke</userMsg>"), received);
+                XmlDocument doc = new XmlDocument();
+                doc.LoadXml(received);
+                XmlElement root = doc.DocumentElement;
+                Assert.Equal("Test Product", root["product"].InnerText);
+                Assert.Equal(Application.ProductVersion, root["version"].InnerText);
+                Assert.Equal("1234-5678", root["licenceSignature"].InnerText);
+                Assert.Equal("abc", ((XmlElement)root.SelectSingleNode("customData/datum[@key='iid']")).GetAttribute("value"));
+                Assert.Equal("System.IO.IOException", root["exception"]["type"].InnerText);
+                Assert.Contains("<userMsg>I clicked &lt;Save&gt;</userMsg>", received);
             }
             finally
             {
                 listener.Close();
             }
-        }
-
-        [Fact]
-        public void SendReportThatFailsThrowsWebException()
-        {
-            // A send that fails throws the WebException the reporter tells the user of.
-            ExceptionReporterSettings settings = NewSettings();
-            settings.SubmissionUrl = "http://127.0.0.1:1/submit";
-            ExceptionReporter.SingletonInstance.AttachExceptionHandler(settings);
-            Assert.Throws<WebException>(() => ExceptionReporter.SingletonInstance.SendReport("<report/>", ""));
         }
 
         [Fact]

@@ -826,7 +826,9 @@ Public Class Scintilla
     Protected Overrides Sub OnGotFocus(ByVal e As System.EventArgs)
         ' Keyboard focus is moved onto the native child. The editor's internal focus flag is set
         ' from SetFocus's return value, which is the previously focused window handle, or zero.
-        SetScintillaFocus(SetFocus(ScintillaHandle) <> IntPtr.Zero)
+        If Initialized Then
+            SetScintillaFocus(SetFocus(ScintillaHandle) <> IntPtr.Zero)
+        End If
     End Sub
 
     Protected Overrides Sub OnLostFocus(ByVal e As System.EventArgs)
