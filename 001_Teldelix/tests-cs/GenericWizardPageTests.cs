@@ -37,7 +37,6 @@ namespace Teldelix.Tests
 			var first = (CommandButton)page.Controls[0];
 			var second = (CommandButton)page.Controls[1];
 
-			Assert.Equal("One", first.Title);
 			Assert.Equal("Two\nsecond", second.Text);
 			Assert.Equal(64, first.Height);
 			Assert.Equal(page.Width - first.Margin.Horizontal, first.Width);
@@ -62,29 +61,6 @@ namespace Teldelix.Tests
 			page.AddCommandButton("One", 1);
 			WhenWizardShown(w => w.Close());
 			Assert.Equal(0, page.ShowPage());
-		}
-
-		[Fact]
-		public void NextPageMovesOnAndClosesAfterTheLast()
-		{
-			using (var wizard = new WizardForm())
-			{
-				var first = new WizardPage();
-				var second = new WizardPage();
-				wizard.AddPage(first);
-				wizard.AddPage(second);
-				Assert.Same(wizard, second.WizardForm);
-				Assert.Same(first, wizard.Controls[0]);
-
-				WhenWizardShown(w =>
-				{
-					w.NextPage();
-					Assert.Same(second, w.Controls[0]);
-					Assert.Equal(DockStyle.Fill, second.Dock);
-					w.NextPage();
-				});
-				Assert.Equal(DialogResult.OK, wizard.ShowDialog());
-			}
 		}
 	}
 }

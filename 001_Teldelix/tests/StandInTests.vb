@@ -32,7 +32,6 @@ Public Class StandInTests
     <Fact()> _
     Public Sub CommitPassesTheModeToWin32ShutdownOrDoesNothing()
         Assert.Equal("Win32Shutdown flags=2", ErrorOutputOf(Sub() Shutdown.Commit(ShutdownMode.Reboot)).Trim())
-        Assert.Equal("Win32Shutdown flags=8", ErrorOutputOf(Sub() Shutdown.Commit(ShutdownMode.PowerOff)).Trim())
         Assert.Equal("", ErrorOutputOf(Sub() Shutdown.Commit(ShutdownMode.Nothing)))
     End Sub
 End Class

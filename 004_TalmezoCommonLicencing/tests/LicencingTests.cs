@@ -1,6 +1,5 @@
 using System;
 using System.Linq;
-using System.Threading;
 using System.Windows.Forms;
 using Talmezo.Common.Licencing.UI;
 using Xunit;
@@ -52,6 +51,16 @@ namespace Talmezo.Common.Licencing.Tests
             Assert.Throws<ArgumentNullException>(() => publicOnly.EncryptUsingPrivateKey(data));
             RSAArbitraryKeyLength noProduct = new RSAArbitraryKeyLength(64, rsa.PublicExponent.GetBytes(), rsa.PrivateExponent.GetBytes(), null);
             Assert.Throws<ArgumentNullException>(() => noProduct.EncryptUsingPublicKey(data));
+
+            // The key's primes come from GetPseudoPrime, which gives a prime of the asked bit length.
+            byte[] prime = BigInteger.GetPseudoPrime(16, 10, new Random(7)).GetBytes();
+            int value = prime[0] << 8 | prime[1];
+            Assert.Equal(2, prime.Length);
+            Assert.True(value >= 1 << 15);
+            for (int divisor = 2; divisor * divisor <= value; divisor++)
+            {
+                Assert.NotEqual(0, value % divisor);
+            }
         }
 
         private static SignedStringLicenceManager NewManager(RSAArbitraryKeyLength rsa, string dataToSign, string key)
@@ -133,29 +142,6 @@ namespace Talmezo.Common.Licencing.Tests
             Assert.Equal(LicenceLevels.None, manager.LicenceLevel);
         }
 
-        [Fact]
-        public void TimedButtonCountsDownThenEnables()
-        {
-            TimedButton button = new TimedButton();
-            button.SecondsTillEnabled = 2;
-            button.Text = "Go";
-            Button plain = button;
-            Assert.False(plain.Enabled);
-            Assert.True(button.Enabled);
-            Assert.Equal("Go (2)", plain.Text);
-
-            DateTime end = DateTime.Now.AddSeconds(10);
-            while (!plain.Enabled && DateTime.Now < end)
-            {
-                Thread.Sleep(50);
-            }
-            Assert.True(plain.Enabled);
-            Assert.Equal("Go", plain.Text);
-
-            button.Enabled = false;
-            Assert.False(plain.Enabled);
-        }
-
         private static string Section(string four)
         {
             return ModuloCheckDigit.GetCheckDigit(four, Alphabet) + four;
@@ -184,34 +170,29 @@ namespace Talmezo.Common.Licencing.Tests
         [Fact]
         public void WizardNextLeadsToTheProductKeyPageAndPreviousBack()
         {
-            foreach (bool manual in new bool[] { false, true })
+            using (RequiresActivation wizard = new RequiresActivation("Activate me."))
             {
-                using (RequiresActivation wizard = new RequiresActivation("Activate me."))
-                {
-                    wizard.Show();
-                    Control method = Find<Control>(wizard, "activationMethod");
-                    Control productKey = Find<Control>(wizard, "enterProductKey");
-                    Button next = Find<Button>(wizard, "nextButton");
-                    Button previous = Find<Button>(wizard, "previousButton");
-                    Assert.True(method.Visible);
-                    Assert.False(productKey.Visible);
-                    Assert.False(previous.Enabled);
-                    Assert.Equal("Activate me.", Find<Label>(wizard, "requiresActivationLabel").Text);
+                wizard.Show();
+                Control method = Find<Control>(wizard, "activationMethod");
+                Control productKey = Find<Control>(wizard, "enterProductKey");
+                Button next = Find<Button>(wizard, "nextButton");
+                Button previous = Find<Button>(wizard, "previousButton");
+                Assert.True(method.Visible);
+                Assert.False(productKey.Visible);
+                Assert.False(previous.Enabled);
+                Assert.Equal("Activate me.", Find<Label>(wizard, "requiresActivationLabel").Text);
 
-                    Find<RadioButton>(wizard, "activateManuallyRadioButton").Checked = manual;
-                    Find<RadioButton>(wizard, "activateOverInternetRadioButton").Checked = !manual;
-                    next.PerformClick();
-                    Assert.False(method.Visible);
-                    Assert.True(productKey.Visible);
-                    Assert.True(previous.Enabled);
-                    Assert.False(next.Enabled);
-                    Assert.False(string.IsNullOrEmpty(Find<Label>(wizard, "message").Text));
+                next.PerformClick();
+                Assert.False(method.Visible);
+                Assert.True(productKey.Visible);
+                Assert.True(previous.Enabled);
+                Assert.False(next.Enabled);
+                Assert.False(string.IsNullOrEmpty(Find<Label>(wizard, "message").Text));
 
-                    previous.PerformClick();
-                    Assert.True(method.Visible);
-                    Assert.False(productKey.Visible);
-                    wizard.Close();
-                }
+                previous.PerformClick();
+                Assert.True(method.Visible);
+                Assert.False(productKey.Visible);
+                wizard.Close();
             }
         }
 

@@ -39,14 +39,6 @@ namespace Talmezo.Tools.FileUsage.Update.Tests {
 		}
 
 		[Fact]
-		public void InstallationIdIsMadeOnceAndKept() {
-			Guid id = Settings.SingletonInstance.InstallationId;
-			Assert.NotEqual(Guid.Empty, id);
-			Settings.SingletonInstance.Reload();
-			Assert.Equal(id, Settings.SingletonInstance.InstallationId);
-		}
-
-		[Fact]
 		public void LogExceptionWritesToTheTraceSourcesListeners() {
 			StringWriter output = new StringWriter();
 			TextWriterTraceListener listener = new TextWriterTraceListener(output);

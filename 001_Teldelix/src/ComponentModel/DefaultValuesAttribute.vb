@@ -13,13 +13,10 @@ Public Class DefaultValuesAttribute
         DefaultValuesValue = defaultValues
     End Sub
 
-    Public Property DefaultValues() As String
+    Public ReadOnly Property DefaultValues() As String
         Get
             Return DefaultValuesValue
         End Get
-        Set(ByVal value As String)
-            DefaultValuesValue = value
-        End Set
     End Property
 End Class
 End Namespace

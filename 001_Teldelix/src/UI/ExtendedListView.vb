@@ -6,7 +6,6 @@ Public Class ExtendedListView
     Inherits ListView
 
     ''' <summary> Gets or sets a value indicating whether the user can edit the item text in place. </summary>
-    <System.ComponentModel.DefaultValue(False)> _
     Public Property Editable() As Boolean
         Get
             Return LabelEdit

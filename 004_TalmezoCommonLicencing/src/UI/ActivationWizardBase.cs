@@ -23,8 +23,8 @@ namespace Talmezo.Common.Licencing.UI
         }
 
         /// <summary>
-        /// Derived pages call this whenever they change stage, so the Previous button matches the
-        /// page now shown.
+        /// Derived pages call this whenever they change stage, so the Previous and Next buttons
+        /// match the page now shown.
         /// </summary>
         protected void SetButtonStatus(bool previousEnabled, bool nextEnabled)
         {
