@@ -5,8 +5,9 @@ Public Class IntegerHelp
     End Function
 
     Public Shared Function Parse(ByVal value As String, ByVal defaultValue As Integer) As Integer
-        If IsInteger(value) Then
-            Return Convert.ToInt32(value)
+        Dim result As Integer
+        If IsInteger(value) AndAlso Integer.TryParse(value, result) Then
+            Return result
         Else
             Return defaultValue
         End If
@@ -17,7 +18,7 @@ Public Class IntegerHelp
 
         For Each C As Char In value
             ' Only digits pass, so signs and spaces give the default. Digit strings beyond Integer
-            ' range pass this check and make Convert.ToInt32 throw.
+            ' range pass this check, and Parse gives the default for them.
             If Char.IsDigit(C) = False Then Return False
         Next
 

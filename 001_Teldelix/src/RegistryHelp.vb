@@ -58,6 +58,7 @@ Public Class RegistryHelp
                 Else
                     RootRegistryKey.DeleteSubKeyTree(key)
                 End If
+                regkey.Close()
             End If
         End Sub
 

@@ -9,6 +9,7 @@ Namespace Teldelix.Tests
 Public Class Person
     Private NameValue As String = "new"
     Private ActiveValue As Boolean
+    Private AgeValue As Integer
 
     Public Property Name() As String
         Get
@@ -26,6 +27,15 @@ Public Class Person
         End Get
         Set(ByVal value As Boolean)
             ActiveValue = value
+        End Set
+    End Property
+
+    Public Property Age() As Integer
+        Get
+            Return AgeValue
+        End Get
+        Set(ByVal value As Integer)
+            AgeValue = value
         End Set
     End Property
 
@@ -111,6 +121,8 @@ Public Class EditorTests
 
         Dim nameBox As LabelTextBox = CType(control.Controls(0), LabelTextBox)
         Dim activeBox As PropertyCheckBox = CType(control.Controls(1), PropertyCheckBox)
+        ' Age is an Integer, a type with no definition, so it has no control.
+        Assert.Equal(2, control.Controls.Count)
         Assert.Equal("Ann", nameBox.Value)
         Assert.Equal("Name", nameBox.Text)
         Assert.True(CBool(activeBox.Value))
@@ -225,6 +237,7 @@ Public Class EditorTests
         editor.Text = "line one"
         editor.ReadOnly = True
         Assert.Equal("line one", editor.Text)
+        Assert.Equal(8, editor.Length)
         Assert.True(editor.ReadOnly)
         Assert.False(editor.Focused)
     End Sub
@@ -234,9 +247,10 @@ Public Class EditorTests
         Dim form As New Form
         Dim editor As New Scintilla
         form.Controls.Add(editor)
-        Dim stayedOpen As Boolean = False
+        Dim stayedOpen As Boolean = False, gotFocus As Boolean = False
         Dim timer As New Timer
         timer.Interval = 200
+        AddHandler editor.GotFocus, Sub() gotFocus = True
         AddHandler form.Shown, Sub() editor.Focus()
         AddHandler timer.Tick, Sub()
                                    timer.Stop()
@@ -246,6 +260,7 @@ Public Class EditorTests
         timer.Start()
         Application.Run(form)
         Assert.True(stayedOpen)
+        Assert.True(gotFocus)
     End Sub
 End Class
 End Namespace

@@ -163,6 +163,7 @@ Public Class HelperTests
         Assert.Equal(42, IntegerHelp.Parse("42"))
         Assert.Equal(0, IntegerHelp.Parse("-1"))
         Assert.Equal(7, IntegerHelp.Parse("", 7))
+        Assert.Equal(7, IntegerHelp.Parse("12345678901", 7))
         Assert.False(IntegerHelp.IsInteger(Nothing))
 
         Assert.Equal(New Object() {1, 4, 7, 10}, ListHelp.GetIntegerList(1, 10, 3).ToArray())

@@ -34,8 +34,10 @@ Public Class ListEditor
             For Each o As Object In form.lb.Items
                 list.Add(o)
             Next
+            form.Dispose()
             Return list
         Else
+            form.Dispose()
             Return value
         End If
     End Function

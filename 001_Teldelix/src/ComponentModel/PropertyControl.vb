@@ -43,6 +43,7 @@ Namespace Teldelix.ComponentModel
         For Each propertyDescriptor As System.ComponentModel.PropertyDescriptor In _
             Me.Properties
             binder = CType(Me.Binders(propertyDescriptor.Name), Binder)
+            If binder Is Nothing Then Continue For
             binder.ControlInterface.Value = _
                 type.GetProperty(propertyDescriptor.Name).GetValue(objects(0), Nothing)
         Next
@@ -74,6 +75,8 @@ Namespace Teldelix.ComponentModel
                     CType(propertyDescriptor.Attributes(GetType(DefaultValuesAttribute)), DefaultValuesAttribute)
                 Dim definition As Definition = _
                     Me.Definitions(propertyDescriptor.PropertyType)
+                ' A property of a type with no definition, such as Integer, gets no control.
+                If definition Is Nothing Then Continue For
                 Dim binder As New Binder
                 binder.PropertyControl = Me
                 binder.Definition = definition

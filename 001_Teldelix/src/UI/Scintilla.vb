@@ -715,7 +715,8 @@ Public Class Scintilla
             ' The native child is not a managed Control, so its mouse and keyboard messages never
             ' pass through this control's own handlers. The filter intercepts them from the
             ' application message loop instead.
-            Application.AddMessageFilter(New MessageFiler(AddressOf MessageCallback))
+            Filter = New MessageFiler(AddressOf MessageCallback)
+            Application.AddMessageFilter(Filter)
 
             Initialized = True
         Else
@@ -829,11 +830,13 @@ Public Class Scintilla
         If Initialized Then
             SetScintillaFocus(SetFocus(ScintillaHandle) <> IntPtr.Zero)
         End If
+        MyBase.OnGotFocus(e)
     End Sub
 
     Protected Overrides Sub OnLostFocus(ByVal e As System.EventArgs)
         ' Tells the editor it has lost focus so that it stops drawing itself as focused.
         SetScintillaFocus(False)
+        MyBase.OnLostFocus(e)
     End Sub
 
     ''' <summary>
@@ -875,8 +878,11 @@ Public Class Scintilla
     Public ReadOnly Property Length() As Integer
         Get
             ' The result is a byte count in the UTF-8 code page set at construction, not a count
-            ' of .NET Chars.
-            Return CInt(SPerform(Constants.SCI_GETLENGTH, 0, 0))
+            ' of .NET Chars. In fallback mode the kept text is counted the same way.
+            If Initialized Then
+                Return CInt(SPerform(Constants.SCI_GETLENGTH, 0, 0))
+            End If
+            Return System.Text.Encoding.UTF8.GetByteCount(If(TextValue, ""))
         End Get
     End Property
 
@@ -928,6 +934,13 @@ Public Class Scintilla
         End Set
     End Property
 
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If Filter IsNot Nothing Then
+            Application.RemoveMessageFilter(Filter)
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
     Protected Overrides ReadOnly Property CreateParams() As CreateParams
         Get
             Dim cp As CreateParams = MyBase.CreateParams
@@ -952,9 +965,13 @@ Public Class Scintilla
     Private DirectPointer As Integer
     ''' <summary>
     ''' True only after the native window, direct pointer and message filter are all set up. Every
-    ''' native call is guarded by it, except in Length.
+    ''' native call is guarded by it.
     ''' </summary>
     Private Initialized As Boolean
+    ''' <summary>
+    ''' The filter added in native mode. Dispose removes it, as it holds this control.
+    ''' </summary>
+    Private Filter As MessageFiler
 
     'win32 api declarations
     Private Declare Function LoadLibrary Lib "kernel32" (ByVal lpLibFileName As String) As IntPtr
