@@ -49,18 +49,19 @@ namespace Talmezo.Common
 		public override void Flush()
 		{
 			// With nothing written since the last flush no block is closed, which avoids adding an
-			// empty block.
-			if (bytesWrittenSinceFlush > 0)
-			{ 
-				lock (compressionStreamLock)
+			// empty block. The lock covers the check and the replacement, so a writer never meets
+			// the closed compressor.
+			lock (compressionStreamLock)
+			{
+				if (bytesWrittenSinceFlush > 0)
 				{
 					compressionStream.Flush();
 					// Closing ends the current deflate block so everything written so far reaches
 					// the underlying stream; a fresh compressor then starts the next block.
 					compressionStream.Close();
+					compressionStream = new DeflateStream(underlyingStream, CompressionMode.Compress, true);
+					bytesWrittenSinceFlush = 0;
 				}
-				compressionStream = new DeflateStream(underlyingStream, CompressionMode.Compress, true);
-				bytesWrittenSinceFlush = 0;
 			}
 		}
 
@@ -111,8 +112,8 @@ namespace Talmezo.Common
 			lock (compressionStreamLock)
 			{
 				compressionStream.Write(buffer, offset, count);
+				this.bytesWrittenSinceFlush += count;
 			}
-			this.bytesWrittenSinceFlush += count;
 		}
 
 		public override int ReadByte()
@@ -130,8 +131,8 @@ namespace Talmezo.Common
 			lock (compressionStreamLock)
 			{
 				compressionStream.WriteByte(value);
+				bytesWrittenSinceFlush++;
 			}
-			bytesWrittenSinceFlush++;
 		}
 
 		public override void Close()

@@ -1,6 +1,7 @@
 #region Using Directives
 
 using System;
+using System.ComponentModel;
 using System.IO;
 using Microsoft.Win32.SafeHandles;
 using System.Security.Permissions;
@@ -90,7 +91,7 @@ namespace Talmezo.Common
 		[SecurityPermission(SecurityAction.LinkDemand, UnmanagedCode = true)]
 		public unsafe int Write<T>(int offset, T data, int size)
 		{
-			int byteWritten, hr;
+			int byteWritten, hr = 0;
 			// The object is pinned so the native call can write through its address while the GC
 			// cannot move it; it must be freed on every path.
 			GCHandle ptr = GCHandle.Alloc(data, GCHandleType.Pinned);
@@ -102,27 +103,33 @@ namespace Talmezo.Common
 			}
 
 			// WriteFile writes size bytes starting at the pinned object's address, so size must
-			// not exceed that object's byte size.
-			NativeMethods.WriteFile(_fh, ptr.AddrOfPinnedObject().ToPointer(), size,
-				out byteWritten, null);
+			// not exceed that object's byte size. Nothing is written when the seek failed.
+			if (hr != 0 || NativeMethods.WriteFile(_fh, ptr.AddrOfPinnedObject().ToPointer(), size,
+				out byteWritten, null) == 0)
+			{
+				ptr.Free();
+				// The file pointer is no longer known, so the next call seeks.
+				_offset = -1;
+				throw new Win32Exception();
+			}
 
 			// adjust offset and length accordingly
-			if (offset + size > _length)
-				_length = offset + size;
+			if (offset + byteWritten > _length)
+				_length = offset + byteWritten;
 
 			// The next call at this offset skips the seek, e.g. writing 16 bytes at 0 leaves
 			// _offset at 16.
-			_offset = offset + size;
+			_offset = offset + byteWritten;
 
 			ptr.Free();
 			return byteWritten;
 		}
 
 		[SecurityPermission(SecurityAction.LinkDemand, UnmanagedCode = true)]
-		public unsafe int ReadInto<T>(int offset, T data, int size)
+		public unsafe int ReadInto<T>(int offset, ref T data, int size)
 		{
 			// read from the file into a struct.
-			int byteRead, hr;
+			int byteRead, hr = 0;
 			GCHandle ptr = GCHandle.Alloc(data, GCHandleType.Pinned);
 
 			// set offset if needed..
@@ -132,16 +139,24 @@ namespace Talmezo.Common
 			}
 
 			// ReadFile fills at most size bytes at the pinned address; byteRead can be less near
-			// end of file.
-			NativeMethods.ReadFile(_fh, ptr.AddrOfPinnedObject().ToPointer(), size,
-				out byteRead, null);
+			// end of file. Nothing is read when the seek failed.
+			if (hr != 0 || NativeMethods.ReadFile(_fh, ptr.AddrOfPinnedObject().ToPointer(), size,
+				out byteRead, null) == 0)
+			{
+				ptr.Free();
+				// The file pointer is no longer known, so the next call seeks.
+				_offset = -1;
+				throw new Win32Exception();
+			}
 
 			// adjust offset and length accordingly
-			if (offset + size > _length)
-				_length = offset + size;
+			if (offset + byteRead > _length)
+				_length = offset + byteRead;
 
-			_offset = offset + size;
+			_offset = offset + byteRead;
 
+			// A struct was pinned as a boxed copy, so the bytes read are handed back through data.
+			data = (T)ptr.Target;
 			ptr.Free();
 			return byteRead;
 		}

@@ -63,7 +63,7 @@ namespace Talmezo.Common
                 throw new ArgumentNullException("collection");
             }
 
-            // Each hive's key is created lazily on first use, so a call that touches only user
+            // Each hive's key is opened lazily on first use, so a call that touches only user
             // settings never opens the local machine key.
             string subKeyName = GetSubKeyName(context);
             RegistryKey localMachine = null;
@@ -79,9 +79,9 @@ namespace Talmezo.Common
                 {
                     if (localMachine == null)
                     {
-                        // CreateSubKey opens the key if it exists and creates it otherwise.
-                        // Writing under the local machine hive usually needs elevated rights.
-                        localMachine = Registry.LocalMachine.CreateSubKey(subKeyName);
+                        // Opened read-only, as writing under the local machine hive usually
+                        // needs elevated rights. A missing key gives null.
+                        localMachine = Registry.LocalMachine.OpenSubKey(subKeyName);
                     }
                     latestKey = localMachine;
                 }
@@ -93,14 +93,16 @@ namespace Talmezo.Common
                     }
                     latestKey = currentUser;
                 }
-                // When no registry value exists, the property's default value becomes the
+                // When no registry key or value exists, the property's default value becomes the
                 // serialized value.
-                value.SerializedValue = latestKey.GetValue(property.Name, property.DefaultValue);
+                value.SerializedValue = latestKey == null ? property.DefaultValue : latestKey.GetValue(property.Name, property.DefaultValue);
                 // Freshly loaded values are marked clean, so SetPropertyValues writes back only
                 // what changed.
                 value.IsDirty = false;
                 values.Add(value);
             }
+            if (localMachine != null) localMachine.Close();
+            if (currentUser != null) currentUser.Close();
             return values;
         }
 
@@ -212,6 +214,8 @@ namespace Talmezo.Common
                     value.IsDirty = false;
                 }
             }
+            if (localMachine != null) localMachine.Close();
+            if (currentUser != null) currentUser.Close();
         } 
         #endregion
 

@@ -5,6 +5,7 @@ namespace Talmezo.Common.Tests
     using System.IO;
     using System.IO.Pipes;
     using System.Text;
+    using System.Threading;
     using Xunit;
 
     public class StreamTests
@@ -30,6 +31,33 @@ namespace Talmezo.Common.Tests
                 Assert.Equal(second, ReadAll(reader, second.Length));
                 Assert.Throws<NotSupportedException>(() => reader.Length);
             }
+        }
+
+        [Fact]
+        public void CompressedStreamTakesWritesWhileAnotherThreadFlushes()
+        {
+            CompressedStream stream = new CompressedStream(new MemoryStream(), false);
+            Exception failure = null;
+            Thread writer = new Thread(() =>
+            {
+                try
+                {
+                    for (int i = 0; i < 200000; i++)
+                    {
+                        stream.WriteByte(1);
+                    }
+                }
+                catch (Exception ex)
+                {
+                    failure = ex;
+                }
+            });
+            writer.Start();
+            while (writer.IsAlive)
+            {
+                stream.Flush();
+            }
+            Assert.Null(failure);
         }
 
         private static byte[] ReadAll(Stream stream, int count)
