@@ -59,12 +59,12 @@ namespace Talmezo.Common.ExceptionReporting
         }
 
         /// <summary>
-        /// Returns the box's text even when the box is hidden, so the caller receives the
-        /// placeholder or designer text.
+        /// Returns the box's text, or "" while it holds the placeholder or user messages are off,
+        /// so only what the user typed is reported.
         /// </summary>
         public string UserMessage
         {
-            get { return userMessageTextBox.Text; }
+            get { return settings.AllowUserMessage && userMessageTextBox.Text != USER_MESSAGE_DEFAULT ? userMessageTextBox.Text : ""; }
         }
 
         #region Event methods
@@ -86,8 +86,10 @@ namespace Talmezo.Common.ExceptionReporting
         {
             // Passes the current text, placeholder included, so the preview shows whatever the box
             // holds when the link is clicked.
-            ExceptionReportDetailsForm f = new ExceptionReportDetailsForm(settings, reportDetails, userMessageTextBox.Text);
-            f.ShowDialog();
+            using (ExceptionReportDetailsForm f = new ExceptionReportDetailsForm(settings, reportDetails, userMessageTextBox.Text))
+            {
+                f.ShowDialog();
+            }
         }
         #endregion
 

@@ -145,8 +145,13 @@ namespace Talmezo.Common.ExceptionReporting.Tests
                         {
                             timer.Stop();
                             openFormHidden = !openForm.Visible;
-                            form.Controls.Find("userMessageTextBox", true)[0].Text = "I clicked <Save>";
-                            ((Button)form.Controls.Find("sendReportButton", true)[0]).PerformClick();
+                            // Under Mono the timer mostly ticks on the open form's thread, so the
+                            // dialog is typed into and sent on its own thread.
+                            form.BeginInvoke(new MethodInvoker(() =>
+                            {
+                                form.Controls.Find("userMessageTextBox", true)[0].Text = "I clicked <Save>";
+                                ((Button)form.Controls.Find("sendReportButton", true)[0]).PerformClick();
+                            }));
                         }
                     };
                     timer.Start();
