@@ -75,10 +75,10 @@ namespace Talmezo.Common
 
 		public void Add(TimeSpan interval, IScheduledCallback obj)
 		{
-			ScheduledEntry tmp = new ScheduledEntry(DateTime.Now + interval, interval, obj);
+			ScheduledEntry entry = new ScheduledEntry(DateTime.Now + interval, interval, obj);
 			lock (_entries)
 			{
-				_entries.Add(tmp);
+				_entries.Add(entry);
 				// Sorting after each add keeps the earliest trigger time at index 0, which Tick
 				// relies on.
 				_entries.Sort();

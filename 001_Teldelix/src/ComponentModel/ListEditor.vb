@@ -46,14 +46,14 @@ Public Class ListEditor
     ''' Edits a list property of any object by name. The named property must carry the attribute.
     ''' </summary>
     Public Overloads Function EditValue(ByVal list As System.Collections.IList, ByVal o As Object, ByVal propertyName As String) As Object
-        Dim pd As PropertyDescriptor = CType((TypeDescriptor.GetProperties(o)(propertyName)), PropertyDescriptor)
+        Dim pd As PropertyDescriptor = TypeDescriptor.GetProperties(o)(propertyName)
         Return EditValue(New Context(pd), Nothing, list)
     End Function
 
     Public Overloads Function EditValue(ByVal list As System.Collections.IList, ByVal itemType As System.Type, ByVal title As String) As Object
         ' Borrows the attribute from PropertyObject.ListProperty to carry the item type and title.
         ' Both are set on every call, so nothing from an earlier call is relied on.
-        Dim pd As PropertyDescriptor = CType((TypeDescriptor.GetProperties(New PropertyObject)("ListProperty")), PropertyDescriptor)
+        Dim pd As PropertyDescriptor = TypeDescriptor.GetProperties(New PropertyObject)("ListProperty")
         Dim attrib As ListEditorPropertiesAttribute = CType(pd.Attributes(GetType(ListEditorPropertiesAttribute)), ListEditorPropertiesAttribute)
         attrib.ItemType = itemType
         attrib.Title = title

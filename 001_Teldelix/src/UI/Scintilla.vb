@@ -708,9 +708,8 @@ Public Class Scintilla
             DirectPointer = CInt(SlowPerform(Constants.SCI_GETDIRECTPOINTER, 0, 0))
 
             SPerform(Constants.SCI_SETCODEPAGE, Constants.SC_CP_UTF8, 0) ' Use UTF-8
-            ' Mask 3 is SC_MOD_INSERTTEXT (1) Or SC_MOD_DELETETEXT (2). WndProc relies on these
-            ' two bits to raise TextChanged.
-            SPerform(Constants.SCI_SETMODEVENTMASK, 3, 0) ' Notify on text insert and delete
+            ' WndProc relies on these two bits to raise TextChanged.
+            SPerform(Constants.SCI_SETMODEVENTMASK, Constants.SC_MOD_INSERTTEXT Or Constants.SC_MOD_DELETETEXT, 0) ' Notify on text insert and delete
 
             ' The native child is not a managed Control, so its mouse and keyboard messages never
             ' pass through this control's own handlers. The filter intercepts them from the
@@ -732,12 +731,11 @@ Public Class Scintilla
         ' is applied only to messages that come from the editor.
         If m.Msg = &H4E Then
             Dim hdr As Scintilla.NotifyHeader = CType(Marshal.PtrToStructure(m.LParam, GetType(Scintilla.NotifyHeader)), Scintilla.NotifyHeader)
-            If CType(hdr.hwndFrom, IntPtr) = ScintillaHandle Then
+            If hdr.hwndFrom = ScintillaHandle Then
                 Dim scn As SCNotification = CType(Marshal.PtrToStructure(m.LParam, GetType(Scintilla.SCNotification)), Scintilla.SCNotification)
-                ' &H1 and &H2 are SC_MOD_INSERTTEXT and SC_MOD_DELETETEXT, the same bits enabled
-                ' by the mask in the constructor. Other modification kinds do not raise
-                ' TextChanged. Handlers receive Nothing as their EventArgs.
-                If (scn.modificationType And &H1L) = &H1L OrElse (scn.modificationType And &H2L) = &H2L Then
+                ' The same bits enabled by the mask in the constructor. Other modification kinds
+                ' do not raise TextChanged. Handlers receive Nothing as their EventArgs.
+                If (scn.modificationType And Constants.SC_MOD_INSERTTEXT) = Constants.SC_MOD_INSERTTEXT OrElse (scn.modificationType And Constants.SC_MOD_DELETETEXT) = Constants.SC_MOD_DELETETEXT Then
                     OnTextChanged(Nothing)
                 End If
             End If
